@@ -155,6 +155,8 @@ Partial Public Class FrmMain
                         ALoc.X = CInt(Results(0))
                         If IsNumeric(Results(1)) Then
                             ALoc.Y = CInt(Results(1))
+                            ' Manual keeps the designer's CenterScreen from moving the form after Load.
+                            Me.StartPosition = FormStartPosition.Manual
                             Me.Location = ALoc
                         End If
                     End If
