@@ -88,10 +88,26 @@ Namespace Multimedia.Midi
         End Function
     End Module
 
-    Public Class InputDevice
+    ''' <summary>What both kinds of device share: the port file that is open, or Nothing.</summary>
+    Public MustInherit Class Device
         Inherits Component
 
-        Private PortFile As String
+        Protected PortFile As String
+
+        Protected Sub New(ByVal Container As IContainer)
+            Container.Add(Me)
+        End Sub
+
+        Public ReadOnly Property IsOpen() As Boolean
+            Get
+                Return PortFile IsNot Nothing
+            End Get
+        End Property
+    End Class
+
+    Public Class InputDevice
+        Inherits Device
+
         Private Position As Long
         Private Reader As Thread
 
@@ -99,7 +115,7 @@ Namespace Multimedia.Midi
         Public Event SysExReceived As EventHandler(Of SysExEventArgs)
 
         Public Sub New(ByVal Container As IContainer)
-            Container.Add(Me)
+            MyBase.New(Container)
         End Sub
 
         Public Shared ReadOnly Property DeviceCount() As Integer
@@ -111,12 +127,6 @@ Namespace Multimedia.Midi
         Public Shared Function GetCapabilities(ByVal Index As Integer) As MidiInCaps
             Return New MidiInCaps With {.name = Ports.Name(Ports.Files("in")(Index))}
         End Function
-
-        Public ReadOnly Property IsOpen() As Boolean
-            Get
-                Return PortFile IsNot Nothing
-            End Get
-        End Property
 
         ''' <summary>Only lines appended after the open are read.</summary>
         Public Sub Open(ByVal Index As Integer)
@@ -196,14 +206,12 @@ Namespace Multimedia.Midi
     End Class
 
     Public Class OutputDevice
-        Inherits Component
-
-        Private PortFile As String
+        Inherits Device
 
         Public Property RunningStatusEnabled As Boolean
 
         Public Sub New(ByVal Container As IContainer)
-            Container.Add(Me)
+            MyBase.New(Container)
         End Sub
 
         Public Shared ReadOnly Property DeviceCount() As Integer
@@ -215,12 +223,6 @@ Namespace Multimedia.Midi
         Public Shared Function GetCapabilities(ByVal Index As Integer) As MidiOutCaps
             Return New MidiOutCaps With {.name = Ports.Name(Ports.Files("out")(Index))}
         End Function
-
-        Public ReadOnly Property IsOpen() As Boolean
-            Get
-                Return PortFile IsNot Nothing
-            End Get
-        End Property
 
         Public Sub Open(ByVal Index As Integer)
             PortFile = Ports.Files("out")(Index)
