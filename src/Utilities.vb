@@ -107,10 +107,12 @@ Public Class Log
     Public Sub New(ByVal Filename As String)
         ' This constructor overwrites any existing file at Filename.
         sr = New StreamWriter(Filename)
+        ' Each line reaches the file at once, so none is lost when the program ends.
+        sr.AutoFlush = True
     End Sub
 
     Public Sub WriteLine(ByVal Text As String)
-        sr.WriteLine(Format(Now, "yyyy-MM-dd hh:mm:ss") & " " & Text)
+        sr.WriteLine(Format(Now, "yyyy-MM-dd HH:mm:ss") & " " & Text)
     End Sub
 
 End Class

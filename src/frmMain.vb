@@ -117,7 +117,7 @@ Partial Public Class FrmMain
                 mnuHideInTray.Checked = Minimize
                 mnuHideTray2.Checked = Minimize
             Else
-                ShowBallon = False
+                ShowBallon = True
                 Minimize = False
             End If
             AKey = IniFile.GetKey("ShowPresetInTray", "Config")
@@ -596,8 +596,9 @@ Partial Public Class FrmMain
             Dim LVItem As ListViewItem
             Dim Index As Integer
             ' Each row needs ShortCut, PresetName, Type and Sysex columns in a table named
-            ' "Mapping", matching what SaveMapping writes.
-            For Each MyRow In MyDataSet.Tables("Mapping").Rows
+            ' "Mapping", matching what SaveMapping writes. A mapping saved with no rows has no
+            ' such table and loads as an empty list.
+            For Each MyRow In If(MyDataSet.Tables("Mapping"), New DataTable).Rows
                 LVItem = New ListViewItem
                 LVItem.Text = MyRow("ShortCut")
                 LVItem.SubItems.Add(MyRow("PresetName"))
@@ -837,7 +838,6 @@ Partial Public Class FrmMain
                         Dim PresetName As String = "MIDI C" & CStr(e.Message.Data1) & "V" & CStr(e.Message.Data2)
                         Dim CurrentItem As ListViewItem = FindItem("MIDI", PresetName)
                         If CurrentItem Is Nothing Then
-                            e.Message.MidiChannel = CInt(Rnd(15))
                             GuitarPortOut.Send(e.Message)
                         Else
                             LVMapping.EnsureVisible(CurrentItem.Index)
@@ -847,11 +847,9 @@ Partial Public Class FrmMain
                             GuitarPortOut.Send(Ex)
                         End If
                     Else
-                        e.Message.MidiChannel = CInt(Rnd(15))
                         GuitarPortOut.Send(e.Message)
                     End If
                 Case Else
-                    e.Message.MidiChannel = CInt(Rnd(15))
                     GuitarPortOut.Send(e.Message)
             End Select
         End If

@@ -117,10 +117,9 @@ Public Class FrmMainTests
             Assert.True(Program.WaitFor(Function() P.Sent().Length = 1))
             P.Send("Foot Controller", "B0 07 7F")
             Assert.True(Program.WaitFor(Function() P.Sent().Length = 2))
-            P.Send("Foot Controller", "B0 07 00")
+            P.Send("Foot Controller", "B3 07 00")
             Assert.True(Program.WaitFor(Function() P.Sent().Length = 3))
-            Assert.Equal({Program.Dump("Clean"), Program.Dump("Lead")}, P.Sent().Take(2))
-            Assert.Matches("^B[01] 07 00$", P.Sent()(2))
+            Assert.Equal({Program.Dump("Clean"), Program.Dump("Lead"), "B3 07 00"}, P.Sent())
         End Using
     End Sub
 
@@ -152,6 +151,12 @@ Public Class FrmMainTests
             Form.LVMapping.Items(0).Selected = True
             Form.mnuRecall.PerformClick()
             Assert.Equal({Program.Dump("Lead")}, P.Sent())
+            Form.mnuDeleteTrigger.PerformClick()
+            Form.SaveFileDialog1.FileName = Path.Combine(P.Folder, "empty.xml")
+            Answer(AddressOf Form.mnuSaveMapping.PerformClick, Click("Save"))
+            Form.OpenFileDialog1.FileName = Form.SaveFileDialog1.FileName
+            Answer(AddressOf Form.mnuLoadMapping.PerformClick, Click("Open"))
+            Assert.Empty(Rows(Form))
         End Using
     End Sub
 

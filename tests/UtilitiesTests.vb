@@ -9,6 +9,15 @@ Public Class UtilitiesTests
         Assert.Throws(Of FormatException)(Function() Utilities.StringToSysex("F0  F7"))
     End Sub
 
+    <Fact> Public Sub LogLinesReachTheFileAtOnce()
+        Dim FileName As String = Path.GetTempFileName()
+        Call New Log(FileName).WriteLine("Started")
+        Using Reader As New StreamReader(New FileStream(FileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+            Assert.EndsWith(" Started", Reader.ReadLine())
+        End Using
+        File.Delete(FileName)
+    End Sub
+
     <Fact> Public Sub MappingRowsSortMidiNumbersInNumericOrder()
         Dim Rows = {"MIDI 12", "MIDI C7V1", "A (65)", "MIDI 2"}.Select(Function(t) New ListViewItem(t)).ToArray()
         Array.Sort(Rows, New LVMappingComparer)
