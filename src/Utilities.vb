@@ -32,29 +32,28 @@ Public Class Utilities
     End Function
 
     Public Shared Function StringToSysex(ByVal StringSysex As String, Optional ByRef Titre As String = Nothing) As Multimedia.Midi.SysExMessage
-        Dim StringImage As String = CType(StringSysex, String)
         'Cut the string using the " " char as separator
-        Dim VarArray As String() = StringImage.Split(New Char() {" "c})
+        Dim VarArray As String() = StringSysex.Split(New Char() {" "c})
         Dim i As Integer
-        Dim [ParamArray] As Byte()
+        Dim SysexBytes As Byte()
 
-        ReDim [ParamArray](VarArray.Length - 1)
+        ReDim SysexBytes(VarArray.Length - 1)
 
         For i = 0 To VarArray.Length - 1
             ' Byte.Parse throws on an empty token, such as from a double space, or on a value
             ' above FF.
-            [ParamArray](i) = Byte.Parse(VarArray(i), Globalization.NumberStyles.HexNumber)
+            SysexBytes(i) = Byte.Parse(VarArray(i), Globalization.NumberStyles.HexNumber)
 
             ' A title is built only when the caller passes a non-Nothing Titre. The default of
             ' Nothing skips it.
             If Not Titre Is Nothing Then
                 If i > 5 And i < 30 Then
-                    If [ParamArray](i) > 0 Then Titre &= Chr([ParamArray](i))
+                    If SysexBytes(i) > 0 Then Titre &= Chr(SysexBytes(i))
                 End If
             End If
         Next
 
-        Return New Multimedia.Midi.SysExMessage(Multimedia.Midi.SysExType.Start, [ParamArray])
+        Return New Multimedia.Midi.SysExMessage(Multimedia.Midi.SysExType.Start, SysexBytes)
     End Function
 
 End Class
@@ -95,8 +94,7 @@ Public Class Section
     ''' Equals.
     ''' </summary>
     Overrides Function GetHashcode() As Integer
-        Dim LocalString As String = Name
-        Return LocalString.GetHashCode()
+        Return Name.GetHashCode()
     End Function
 
 End Class
