@@ -73,7 +73,7 @@ Partial Class FrmMain
         Me.mnuHideInTray = New System.Windows.Forms.MenuItem
         Me.mnuShowPreset2 = New System.Windows.Forms.MenuItem
         Me.MenuItem3 = New System.Windows.Forms.MenuItem
-        Me.mnuFileExit = New System.Windows.Forms.MenuItem
+        Me.mnuTrayExit = New System.Windows.Forms.MenuItem
         Me.GuitarPortIn = New Multimedia.Midi.InputDevice(Me.components)
         Me.ControllerIn = New Multimedia.Midi.InputDevice(Me.components)
         Me.GuitarPortOut = New Multimedia.Midi.OutputDevice(Me.components)
@@ -311,7 +311,7 @@ Partial Class FrmMain
         '
         'TrayMenu
         '
-        Me.TrayMenu.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuShow, Me.MenuItem5, Me.mnuHideInTray, Me.mnuShowPreset2, Me.MenuItem3, Me.mnuFileExit})
+        Me.TrayMenu.MenuItems.AddRange(New System.Windows.Forms.MenuItem() {Me.mnuShow, Me.MenuItem5, Me.mnuHideInTray, Me.mnuShowPreset2, Me.MenuItem3, Me.mnuTrayExit})
         '
         'mnuShow
         '
@@ -339,10 +339,10 @@ Partial Class FrmMain
         Me.MenuItem3.Index = 4
         Me.MenuItem3.Text = "-"
         '
-        'mnuFileExit
+        'mnuTrayExit
         '
-        Me.mnuFileExit.Index = 5
-        Me.mnuFileExit.Text = "Exit"
+        Me.mnuTrayExit.Index = 5
+        Me.mnuTrayExit.Text = "Exit"
         '
         'GuitarPortOut
         '
@@ -411,7 +411,7 @@ Partial Class FrmMain
     Friend WithEvents mnuStayTop As System.Windows.Forms.MenuItem
     Friend WithEvents mnuShow As System.Windows.Forms.MenuItem
     Friend WithEvents MenuItem3 As System.Windows.Forms.MenuItem
-    Friend WithEvents mnuFileExit As System.Windows.Forms.MenuItem
+    Friend WithEvents mnuTrayExit As System.Windows.Forms.MenuItem
     Friend WithEvents SaveFileDialog1 As System.Windows.Forms.SaveFileDialog
     Friend WithEvents ContextMenu1 As System.Windows.Forms.ContextMenu
     Friend WithEvents StatusBarPanel1 As System.Windows.Forms.StatusBarPanel

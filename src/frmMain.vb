@@ -62,7 +62,7 @@ Partial Public Class FrmMain
     Private CanRun As Boolean = True
 
     Private Sub FrmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.Text = "GuitarPort Remote v1.0"
+        Me.Text = Utilities.APP_NAME_VERSION
         CanRun = CreerMutex()
         If CanRun Then
             AddHandler ControllerIn.ChannelMessageReceived, AddressOf ControllerIn_ChannelMessageReceived
@@ -77,7 +77,7 @@ Partial Public Class FrmMain
             LastGPInMessage = "n/a"
             LastContInMessage = "n/a"
 
-            TrayIcon.Text = "GuitarPort Remote"
+            TrayIcon.Text = Utilities.APP_NAME
             Me.IniFile = New IniFile(Application.StartupPath & "\Settings.ini", True)
             OpenFileDialog1.InitialDirectory = Application.StartupPath
             SaveFileDialog1.InitialDirectory = Application.StartupPath
@@ -362,7 +362,7 @@ Partial Public Class FrmMain
     ''' </summary>
     Private Function CreerMutex() As Boolean
         Const MUTEX_NAME As String = "GPRemote"
-        Dim UnGroupWndHandle As Integer
+        Dim RunningInstanceHandle As Integer
         Dim CurrentTitle As Object
 
         ' assume mutex could not be created 
@@ -383,9 +383,9 @@ Partial Public Class FrmMain
                 ' FindWindow call. That way the handle found belongs to the other instance, not
                 ' this one. The title is put back right after.
                 Me.Text = ""
-                UnGroupWndHandle = FindWindow(Nothing, CurrentTitle)
+                RunningInstanceHandle = FindWindow(Nothing, CurrentTitle)
                 Me.Text = CurrentTitle
-                SendMessage(UnGroupWndHandle, WM_CUSTOM_ACTIVATE, 0, 0)
+                SendMessage(RunningInstanceHandle, WM_CUSTOM_ACTIVATE, 0, 0)
             End If
 
         Catch ex As Exception
@@ -679,7 +679,7 @@ Partial Public Class FrmMain
     End Sub
 
     ''' <summary>
-    ''' The dialog is modal. Its result is applied by ShowCaptureForm against the selected row once
+    ''' The dialog is modal. Its result is applied by ApplyCaptureResult against the selected row once
     ''' it closes.
     ''' </summary>
     Private Sub EditTrigger()
@@ -700,7 +700,7 @@ Partial Public Class FrmMain
             End Select
             CaptureForm.TopMost = mnuStayTop.Checked
             CaptureForm.ShowDialog()
-            ShowCaptureForm(CurrentItem)
+            ApplyCaptureResult(CurrentItem)
             CaptureForm.btnGuitarPortCapture.Visible = False
             CaptureForm.EditMode = False
         End If
@@ -710,7 +710,7 @@ Partial Public Class FrmMain
         EditTrigger()
     End Sub
 
-    Private Sub ShowCaptureForm(Optional ByVal ListItem As ListViewItem = Nothing)
+    Private Sub ApplyCaptureResult(Optional ByVal ListItem As ListViewItem = Nothing)
         If CaptureForm.DialogResult = System.Windows.Forms.DialogResult.OK Then
             Dim TriggerType As String
             Dim Index As Integer
@@ -819,8 +819,8 @@ Partial Public Class FrmMain
                     ' Program change trigger text is "MIDI " + program number, so program 5 gives
                     ' "MIDI 5". It cannot collide with controller triggers, which have a "C" after
                     ' the space.
-                    Dim PresetName As String = "MIDI " & e.Message.Data1
-                    Dim CurrentItem As ListViewItem = FindItem("MIDI", PresetName)
+                    Dim Trigger As String = "MIDI " & e.Message.Data1
+                    Dim CurrentItem As ListViewItem = FindItem("MIDI", Trigger)
                     If Not CurrentItem Is Nothing Then
                         LVMapping.EnsureVisible(CurrentItem.Index)
                         CurrentItem.Selected = True
@@ -835,8 +835,8 @@ Partial Public Class FrmMain
                         ' Controller trigger text is "MIDI C" + controller number + "V" + value.
                         ' Controller 7 at value 127 gives "MIDI C7V127". A lookup is tried only
                         ' when some row in the mapping starts with "MIDI C".
-                        Dim PresetName As String = "MIDI C" & CStr(e.Message.Data1) & "V" & CStr(e.Message.Data2)
-                        Dim CurrentItem As ListViewItem = FindItem("MIDI", PresetName)
+                        Dim Trigger As String = "MIDI C" & e.Message.Data1 & "V" & e.Message.Data2
+                        Dim CurrentItem As ListViewItem = FindItem("MIDI", Trigger)
                         If CurrentItem Is Nothing Then
                             GuitarPortOut.Send(e.Message)
                         Else
@@ -932,7 +932,7 @@ Partial Public Class FrmMain
         CaptureForm.Text = "Map New Preset"
         CaptureForm.TopMost = mnuStayTop.Checked
         CaptureForm.ShowDialog()
-        ShowCaptureForm()
+        ApplyCaptureResult()
     End Sub
 
     Private Sub ContextMenu1_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles ContextMenu1.Popup
@@ -1004,7 +1004,7 @@ Partial Public Class FrmMain
         TrayIcon.RestoreFromTray(Me.Handle)
         TopMost = mnuStayTop.Checked
     End Sub
-    Private Sub mnuFileExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFileExit.Click
+    Private Sub mnuTrayExit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuTrayExit.Click
         CloseForced = True
         Me.Close()
     End Sub

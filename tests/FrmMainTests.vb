@@ -207,7 +207,7 @@ Public Class FrmMainTests
             Form.mnuHideInTray.PerformClick()
             Assert.True(Form.Visible And Not Form.TrayIcon.Visible And Not Form.mnuHideTray2.Checked)
             Form.mnuHideTray2.PerformClick()
-            Form.mnuFileExit.PerformClick()
+            Form.mnuTrayExit.PerformClick()
             Assert.True(Form.IsDisposed)
             P.Exit()
             Form = P.Start()
